@@ -25,7 +25,7 @@ Module mdlMain
         ' Naming frmMulti creates its default instance, whose constructor reads gSetting.Item, so
         ' settings must be loaded first.
         fMain = New ssMain(frmMulti, frmConfig)
-        fMain.MainProc(cnt, args)
+        Environment.ExitCode = fMain.MainProc(cnt, args)
 
     End Sub
 
