@@ -131,7 +131,8 @@ Partial Public Class ssBase
     End Sub
 
     Private Sub ssBase_LostFocus(sender As Object, e As EventArgs) Handles MyBase.LostFocus
-        If _ssm = SS_MODE.SCREEN_SAVER Then
+        ' Focus is also lost while the closed form is disposed; closing again then would recurse.
+        If _ssm = SS_MODE.SCREEN_SAVER And Not Disposing Then
             Close()
         End If
     End Sub
