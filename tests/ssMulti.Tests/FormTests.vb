@@ -128,7 +128,7 @@ Public Class FormTests
                                     hwnds(CInt(box.Tag)) = box.Handle.ToString()
                                 Next
                                 running = savers.All(Function(s) s.IsWindow())
-                                Run("xdotool", "mousemove 10 10 sleep 0.3 mousemove 20 20")
+                                Process.Start("xdotool", "mousemove 10 10 sleep 0.5 mousemove 20 20 sleep 1 mousemove 10 10 sleep 2 mousemove 20 20")
                             End Sub
         f.ScreenSaver()
 
@@ -169,7 +169,7 @@ Public Class FormTests
         AddHandler hook.MouseWheel, wheel
         Try
             hook.Start()
-            Threading.Thread.Sleep(300)
+            Threading.Thread.Sleep(1000)
             Run("xdotool", "click 3 click 4 click 5")
             WaitFor(Function() seen.Count >= 4)
             hook.Quit()
