@@ -14,24 +14,17 @@ Partial Public Class ssMain
             Return True
         End If
         opt = argv(0).ToLower()
+        If opt = "/p" And argc > 1 Then
+            opt = opt & ":" & argv(1)
+        End If
         Select Case StrMid(opt, 0, 2)
             Case "/c"
                 _ssm = SS_MODE.CONFIG
                 If opt.Length = 2 Then
                     Return True
                 End If
-                If StrMid(opt, 2, 1) <> ":" OrElse Not Long.TryParse(StrMid(opt, 3), h) Then
-                    Return False
-                End If
             Case "/p"
                 _ssm = SS_MODE.PREVIEW
-                If opt.Length = 2 Then
-                    If argc < 2 OrElse Not Long.TryParse(argv(1), h) Then
-                        Return False
-                    End If
-                ElseIf StrMid(opt, 2, 1) <> ":" OrElse Not Long.TryParse(StrMid(opt, 3), h) Then
-                    Return False
-                End If
             Case "/s"
                 _ssm = SS_MODE.SCREEN_SAVER
                 Return opt.Length = 2
@@ -41,6 +34,11 @@ Partial Public Class ssMain
             Case Else
                 Return False
         End Select
+
+        ' 親ウィンドウのハンドル(10進数)
+        If StrMid(opt, 2, 1) <> ":" OrElse Not Long.TryParse(StrMid(opt, 3), h) Then
+            Return False
+        End If
         _handle = New IntPtr(h)
         Return True
     End Function
