@@ -28,6 +28,7 @@ struct hook { HOOKPROC proc; volatile int stop; };
 
 static Display *dpy;
 static int failed;
+static int (*old_handler)(Display *, XErrorEvent *);
 
 static int ignore_error(Display *d, XErrorEvent *e) { (void)d; (void)e; failed = 1; return 0; }
 
@@ -37,13 +38,14 @@ static Display *begin(void)
 {
     if (!dpy) dpy = XOpenDisplay(NULL);
     failed = 0;
+    if (dpy) old_handler = XSetErrorHandler(ignore_error);
     return dpy;
 }
 
-static int done(int (*old)(Display *, XErrorEvent *))
+static int done(void)
 {
     XSync(dpy, False);
-    XSetErrorHandler(old);
+    XSetErrorHandler(old_handler);
     return !failed;
 }
 
@@ -52,10 +54,9 @@ intptr_t SetParent(intptr_t child, intptr_t parent)
     Window root, old = 0, *kids = NULL;
     unsigned int n;
     if (!begin()) return 0;
-    int (*h)(Display *, XErrorEvent *) = XSetErrorHandler(ignore_error);
     if (XQueryTree(dpy, child, &root, &old, &kids, &n) && kids) XFree(kids);
     XReparentWindow(dpy, child, parent, 0, 0);
-    return done(h) ? (intptr_t)old : 0;
+    return done() ? (intptr_t)old : 0;
 }
 
 int GetWindowRect(intptr_t hwnd, RECT *r)
@@ -64,12 +65,11 @@ int GetWindowRect(intptr_t hwnd, RECT *r)
     Window child;
     int x = 0, y = 0;
     if (!begin()) return 0;
-    int (*h)(Display *, XErrorEvent *) = XSetErrorHandler(ignore_error);
     if (XGetWindowAttributes(dpy, hwnd, &a)) {
         XTranslateCoordinates(dpy, hwnd, a.root, 0, 0, &x, &y, &child);
         r->left = x; r->top = y; r->right = x + a.width; r->bottom = y + a.height;
     }
-    return done(h);
+    return done();
 }
 
 intptr_t GetModuleHandle(const char *name)
