@@ -155,7 +155,7 @@ Public Class frmMulti
             arrPcb(i) = New PictureBox()
             With arrPcb(i)
                 ' Tag holds the display number; ExecuteScreenSavers finds the box by comparing Tag
-                ' with the position in DisplayList.
+                ' with the entry's Index, or with the position in DisplayList when EveryDisplay is off.
                 .Tag = i
                 .BackColor = Color.Black
                 ' Stays hidden unless a DisplayList entry claims this screen, so a screen with no
@@ -411,13 +411,13 @@ Public Class frmMulti
             For Each oPnl As Control In Me.Controls
                 ' Only direct children of the form are searched here; region boxes are nested one
                 ' level down.
-                If oPnl.GetType Is GetType(PictureBox) AndAlso CInt(oPnl.Tag) = d Then
+                If oPnl.GetType Is GetType(PictureBox) AndAlso CInt(oPnl.Tag) = If(cnf.EveryDisplay, cnf.DisplayList(d).Index, d) Then
                     oPda = CType(oPnl, PictureBox)
                     Exit For
                 End If
             Next
-            ' No box for this entry, e.g. EveryDisplay off and d above 0, or more entries than
-            ' screens, so its savers are not started.
+            ' No box for this entry, e.g. EveryDisplay off and d above 0, or an Index with no
+            ' screen, so its savers are not started.
             If IsNothing(oPda) Then
                 Continue For
             End If

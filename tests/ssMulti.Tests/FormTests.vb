@@ -116,6 +116,8 @@ Public Class FormTests
         Dim dir As String = NewTempDir()
         Dim savers() As clsSSInfo = Enumerable.Range(0, 4).Select(Function(i) FakeSaver(dir, "s" & i)).ToArray()
         Dim cnf As New clsConfig
+        ' An entry for a second screen, listed first, must not take the first screen's box.
+        cnf.DisplayList.Add(New clsDisplayInfo With {.Index = 1, .Divide = DIVIDE_SCREEN_MODE.ONE, .Saver = SaverList()})
         cnf.DisplayList.Add(New clsDisplayInfo With {.Index = 0, .Divide = DIVIDE_SCREEN_MODE.FOUR, .Saver = SaverList(savers)})
         UseSettings(cnf)
         Dim f As New frmMulti
