@@ -42,13 +42,13 @@ Public Class frmConfig
     Private Sub frmConfig_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         If Not IsNothing(_ucAllDisplay) Then
             _ucAllDisplay.Dispose()
-            _ucDisplays = Nothing
+            _ucAllDisplay = Nothing
         End If
         If Not IsNothing(_ucDisplays) Then
             For i = 0 To _ucDisplays.Count - 1
                 If Not IsNothing(_ucDisplays(i)) Then
                     _ucDisplays(i).Dispose()
-                    _ucDisplays = Nothing
+                    _ucDisplays(i) = Nothing
                 End If
             Next
             _ucDisplays = Nothing
@@ -155,7 +155,7 @@ Public Class frmConfig
             End If
 
             ' 各ディスプレイ個別の情報を設定する
-            If .EveryDisplay Then
+            If .EveryDisplay Or _displayCnt <= 1 Then
                 If Not IsNothing(.DisplayList) Then
                     infCnt = .DisplayList.Count
                 Else
@@ -167,6 +167,7 @@ Public Class frmConfig
                 For i As Integer = 0 To _ucDisplays.Count - 1
                     If i < infCnt Then
                         _ucDisplays(i).DisplayInfo = .DisplayList.Item(i)
+                        _ucDisplays(i).DisplayIndex = i
                     Else
                         _ucDisplays(i).DisplayIndex = i
                         _ucDisplays(i).Divide = DIVIDE_SCREEN_MODE.ZERO
