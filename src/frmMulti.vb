@@ -407,18 +407,18 @@ Public Class frmMulti
         For d As Integer = 0 To cnf.DisplayList.Count - 1
 
             ' 対象のディスプレイを特定し本処理を実行
-            Dim oPda As PictureBox = Nothing
+            Dim oDisplay As PictureBox = Nothing
             For Each oPnl As Control In Me.Controls
                 ' Only direct children of the form are searched here; region boxes are nested one
                 ' level down.
                 If oPnl.GetType Is GetType(PictureBox) AndAlso CInt(oPnl.Tag) = If(cnf.EveryDisplay, cnf.DisplayList(d).Index, d) Then
-                    oPda = CType(oPnl, PictureBox)
+                    oDisplay = CType(oPnl, PictureBox)
                     Exit For
                 End If
             Next
             ' No box for this entry, e.g. EveryDisplay off and d above 0, or an Index with no
             ' screen, so its savers are not started.
-            If IsNothing(oPda) Then
+            If IsNothing(oDisplay) Then
                 Continue For
             End If
 
@@ -427,15 +427,15 @@ Public Class frmMulti
                 For p As Integer = 0 To .List.Count - 1
 
                     ' 対象の領域を特定し本処理を実行
-                    Dim oPdb As PictureBox = Nothing
-                    For Each oPcb As Control In oPda.Controls
+                    Dim oRegion As PictureBox = Nothing
+                    For Each oPcb As Control In oDisplay.Controls
                         If oPcb.GetType Is GetType(PictureBox) AndAlso CInt(oPcb.Tag) = p Then
-                            oPdb = CType(oPcb, PictureBox)
+                            oRegion = CType(oPcb, PictureBox)
                             Exit For
                         End If
                     Next
                     ' Saver.List entries beyond the region count have no box and are not started.
-                    If IsNothing(oPdb) Then
+                    If IsNothing(oRegion) Then
                         Continue For
                     End If
 
@@ -444,7 +444,7 @@ Public Class frmMulti
                         ' Reading Handle creates the window handle if it does not exist yet, so
                         ' each child can be given its region's handle during Load, before the form
                         ' is shown.
-                        .Preview(oPdb.Handle)
+                        .Preview(oRegion.Handle)
                     End With
 
                 Next
@@ -467,8 +467,8 @@ Public Class frmMulti
 
         ' Load does not return until every child reports a window or sec seconds pass, so the form
         ' first appears only after that.
-        Dim tmp As Date = Date.Now
-        Do While (Date.Now - tmp).TotalSeconds < sec
+        Dim startTime As Date = Date.Now
+        Do While (Date.Now - startTime).TotalSeconds < sec
 
             ' An empty layout leaves stop_f True and ends the wait on the first pass.
             Dim stop_f As Boolean = True
