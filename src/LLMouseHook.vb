@@ -246,8 +246,7 @@ Public Class LLMouseHook
     Private Function HighValue(value As Integer) As Short
         ' The wheel delta is the signed high word of mouseData; the arithmetic shift keeps the
         ' sign, e.g. &H00780000 gives 120 and &HFF880000 gives -120.
-        Dim sh As Short = value >> 16
-        Return sh
+        Return value >> 16
     End Function
 
 #End Region

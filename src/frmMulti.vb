@@ -150,7 +150,6 @@ Public Class frmMulti
 
         ' PictureBoxの作成
         Dim arrPcb(display - 1) As PictureBox
-        Dim dispCnfSize As Size
         For i = 0 To display - 1
             arrPcb(i) = New PictureBox()
             With arrPcb(i)
@@ -180,7 +179,6 @@ Public Class frmMulti
                 Next
             Next
         Else
-            dispCnfSize = ClientSize
             With arrPcb(0)
                 .Location = New Point(0, 0)
                 .ClientSize = ClientSize
@@ -221,7 +219,6 @@ Public Class frmMulti
         Select Case cnf.Divide
             Case DIVIDE_SCREEN_MODE.ONE
                 ' 1分割
-                pcbSize = display.ClientSize
                 With arrPcb(0)
                     .Location = New Point(0, 0)
                     .ClientSize = display.ClientSize
